@@ -145,7 +145,7 @@ Public Class CDownload
 
                         ' CreateNew throws if the file reappears after the existence check, and
                         ' FileShare.None keeps other writers out while downloading.
-                        pfileWriter = New StreamWriter(New FileStream(sFile, FileMode.CreateNew, FileAccess.Write, FileShare.None))
+                        pfileWriter = New StreamWriter(New FileStream(sFile, FileMode.CreateNew, FileAccess.Write, FileShare.None), Encoding.GetEncoding(28591))
                     Catch ex As System.ArgumentNullException
                         downloadSuccess = True
                         frmMain.EnableDownloadAgainAfterError(ex)
@@ -163,9 +163,9 @@ Public Class CDownload
                 End Try
 
 
-                Dim pReader As New StreamReader(pResponse.GetResponseStream, Encoding.ASCII)
-                ' With ASCII decoding each byte yields one char, so the count read can be
-                ' subtracted from the byte total.
+                Dim pReader As New StreamReader(pResponse.GetResponseStream, Encoding.GetEncoding(28591), False)
+                ' ISO-8859-1 maps each byte to one char and back, so every byte value is written as
+                ' it was sent and the count read can be subtracted from the byte total.
                 numberOfBytesRead = pReader.Read(charBuffer, 0, bufferSize)
 
                 ' Store each read in the file
