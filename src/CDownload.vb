@@ -85,7 +85,7 @@ Public Class CDownload
                 Dim pCollection As HttpWebRequest = DirectCast(System.Net.WebRequest.Create(uRIToResolve_Renamed), System.Net.HttpWebRequest)
 
                 pCollection.AllowAutoRedirect = True
-                If normalUserName <> Nothing Then pCollection.Credentials = New CredentialCache
+                If normalUserName <> Nothing Then pCollection.Credentials = New NetworkCredential(normalUserName, normalPassword)
                 If proxyUserName <> Nothing Then pCollection.Credentials = New CredentialCache
 
                 Dim pResponse As HttpWebResponse = DirectCast(pCollection.GetResponse(), System.Net.HttpWebResponse)
