@@ -72,7 +72,7 @@ Public Class CDownload
         While Not (downloadSuccess)
             Try
                 If proxy Then
-                    Dim pProxy As WebProxy = WebProxy.GetDefaultProxy()
+                    Dim pProxy As WebProxy = New WebProxy(proxyServer, proxyPort)
                     pProxy.BypassProxyOnLocal = True
                     ' Setting GlobalProxySelection changes the default proxy for every later
                     ' WebRequest in this process, not only this download.
@@ -86,7 +86,7 @@ Public Class CDownload
 
                 pCollection.AllowAutoRedirect = True
                 If normalUserName <> Nothing Then pCollection.Credentials = New NetworkCredential(normalUserName, normalPassword)
-                If proxyUserName <> Nothing Then pCollection.Credentials = New CredentialCache
+                If proxyUserName <> Nothing Then pCollection.Proxy.Credentials = New NetworkCredential(proxyUserName, proxyPassword)
 
                 Dim pResponse As HttpWebResponse = DirectCast(pCollection.GetResponse(), System.Net.HttpWebResponse)
 
