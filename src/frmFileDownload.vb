@@ -32,8 +32,9 @@ Public Class frmFileDownload
         Select Case dres
             Case DialogResult.OK
                 Dim strFileNameFull As String = OpenFileDialog1.FileName.ToString()
-                ' Keeps only the folder of the chosen file, e.g. "C:\dl\a.zip" becomes "C:\dl".
-                Dim lastIndex As Integer = strFileNameFull.LastIndexOf("\")
+                ' Keeps only the folder of the chosen file, e.g. "C:\dl\a.zip" becomes "C:\dl" on Windows and
+                ' "/dl/a.zip" becomes "/dl" under Mono.
+                Dim lastIndex As Integer = strFileNameFull.LastIndexOf(Path.DirectorySeparatorChar)
                 If lastIndex > 0 Then
                     txtFileName.Text = strFileNameFull.Substring(0, lastIndex)
                 End If
