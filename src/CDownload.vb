@@ -70,6 +70,7 @@ Public Class CDownload
         ' Every handled outcome sets downloadSuccess to True, so this body runs once; retrying is
         ' left to the form through EnableDownloadAgainAfterError.
         While Not (downloadSuccess)
+            Dim pResponse As HttpWebResponse = Nothing
             Try
                 If proxy Then
                     Dim pProxy As WebProxy = New WebProxy(proxyServer, proxyPort)
@@ -88,7 +89,7 @@ Public Class CDownload
                 If normalUserName <> Nothing Then pCollection.Credentials = New NetworkCredential(normalUserName, normalPassword)
                 If proxyUserName <> Nothing Then pCollection.Proxy.Credentials = New NetworkCredential(proxyUserName, proxyPassword)
 
-                Dim pResponse As HttpWebResponse = DirectCast(pCollection.GetResponse(), System.Net.HttpWebResponse)
+                pResponse = DirectCast(pCollection.GetResponse(), System.Net.HttpWebResponse)
 
                 Dim strPath As String = pResponse.ResponseUri.AbsolutePath
                 Dim iPos As Integer = InStrRev(strPath, "/")
@@ -161,7 +162,8 @@ Public Class CDownload
                     downloadSuccess = True
                     frmMain.EnableDownloadAgainAfterError(ex)
                 End Try
-
+                ' Without a file to write into, the error is already reported and nothing is read.
+                If pfileWriter Is Nothing Then Exit Try
 
                 Dim pReader As New StreamReader(pResponse.GetResponseStream, Encoding.GetEncoding(28591), False)
                 ' ISO-8859-1 maps each byte to one char and back, so every byte value is written as
@@ -202,8 +204,9 @@ Public Class CDownload
                 downloadSuccess = True
                 frmMain.EnableDownloadAgainAfterError(ex)
             Finally
-                ' If the file stream is still not closed, close it.
+                ' If the file stream or the response is still not closed, close it.
                 If pfileWriter IsNot Nothing Then pfileWriter.Close()
+                If pResponse IsNot Nothing Then pResponse.Close()
             End Try
         End While
     End Sub

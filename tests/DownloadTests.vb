@@ -79,17 +79,20 @@ Public Class DownloadTests
         Using server As New TestServer(Function(head) ("200 OK", Encoding.ASCII.GetBytes("new"))), driver As New FormDriver()
             Dim url As String = "http://127.0.0.1:" & server.Port & "/notes.txt"
             driver.Answer = DialogResult.Cancel
-            driver.Download(url, folder)
+            ' Three refusals: a response left open holds one of the two connections a host gets.
+            For refusal As Integer = 1 To 3
+                driver.Download(url, folder)
+            Next
             Assert.Equal("old", File.ReadAllText(target))
 
             driver.Answer = DialogResult.OK
             driver.Download(url, folder)
             Assert.Equal("new", Encoding.ASCII.GetString(driver.ReadWhenClosed(target)))
 
-            Assert.Equal(3, driver.Messages.Count)
+            Assert.Equal(7, driver.Messages.Count)
             Assert.StartsWith("File Exists: ", driver.Messages(0))
             Assert.Contains("File exists change the file name", driver.Messages(1))
-            Assert.StartsWith("File Exists: ", driver.Messages(2))
+            Assert.StartsWith("File Exists: ", driver.Messages(6))
         End Using
     End Sub
 
