@@ -106,6 +106,11 @@ Public Class frmFileDownload
     ''' bytes remaining, so the bar counts down to empty.
     ''' </summary>
     Public Sub HandleStatus(ByVal FileSize As Integer, ByVal started As Boolean)
+        ' CDownload calls from its own thread; the controls are changed on the form's thread.
+        If InvokeRequired Then
+            Invoke(New Action(Of Integer, Boolean)(AddressOf HandleStatus), FileSize, started)
+            Return
+        End If
         lblStatus.Text = "File Size Remaining : " + CStr(FileSize)
         If Not started Then
             Try
@@ -130,6 +135,10 @@ Public Class frmFileDownload
 
 
     Public Sub EnableDownloadAgainAfterError(ByVal e As Exception)
+        If InvokeRequired Then
+            Invoke(New Action(Of Exception)(AddressOf EnableDownloadAgainAfterError), e)
+            Return
+        End If
         MessageBox.Show(e.ToString(), "Error in HTTP download", MessageBoxButtons.OK)
         cmdDownload.Enabled = True
     End Sub

@@ -47,6 +47,9 @@ Public Class DownloadTests
                                            Return ("200 OK", page)
                                        End Function),
               driver As New FormDriver()
+            ' The download thread must leave the controls to the form's thread.
+            Dim changedOffThread As Boolean = False
+            AddHandler driver.Control("lblStatus").TextChanged, Sub(label, e) changedOffThread = changedOffThread OrElse DirectCast(label, Control).InvokeRequired
             driver.Download("http://127.0.0.1:" & server.Port & "/go", folder)
             Assert.Equal(served, driver.ReadWhenClosed(Path.Combine(folder, "data.bin")))
             Assert.Equal("File Size Remaining : 0", driver.Control("lblStatus").Text)
@@ -55,6 +58,7 @@ Public Class DownloadTests
             driver.Download("http://127.0.0.1:" & server.Port & "/", folder)
             Assert.Equal(page, driver.ReadWhenClosed(Path.Combine(folder, "default.htm")))
             Assert.Empty(driver.Messages)
+            Assert.False(changedOffThread)
         End Using
     End Sub
 
