@@ -83,13 +83,13 @@ Public Class CDownload
                 ' Resolve the URI.
                 Dim uRIToResolve_Renamed As String = Me.UriToResolve
                 ' Open an stream to the HTTP resource specified by the HTTP URL.
-                Dim pCollection As HttpWebRequest = DirectCast(System.Net.WebRequest.Create(uRIToResolve_Renamed), System.Net.HttpWebRequest)
+                Dim pRequest As HttpWebRequest = DirectCast(System.Net.WebRequest.Create(uRIToResolve_Renamed), System.Net.HttpWebRequest)
 
-                pCollection.AllowAutoRedirect = True
-                If normalUserName <> Nothing Then pCollection.Credentials = New NetworkCredential(normalUserName, normalPassword)
-                If proxyUserName <> Nothing Then pCollection.Proxy.Credentials = New NetworkCredential(proxyUserName, proxyPassword)
+                pRequest.AllowAutoRedirect = True
+                If normalUserName <> Nothing Then pRequest.Credentials = New NetworkCredential(normalUserName, normalPassword)
+                If proxyUserName <> Nothing Then pRequest.Proxy.Credentials = New NetworkCredential(proxyUserName, proxyPassword)
 
-                pResponse = DirectCast(pCollection.GetResponse(), System.Net.HttpWebResponse)
+                pResponse = DirectCast(pRequest.GetResponse(), System.Net.HttpWebResponse)
 
                 Dim strPath As String = pResponse.ResponseUri.AbsolutePath
                 Dim iPos As Integer = InStrRev(strPath, "/")

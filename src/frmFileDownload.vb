@@ -73,12 +73,12 @@ Public Class frmFileDownload
                 ' A non-numeric port makes CInt throw, and the Catch below re-enables Download.
                 lPort = CInt(txtPort.Text)
             End If
-            Dim dléChargement As CDownload = New CDownload(URL, sUserName, sPassword, bUseProxy, sProxyServer, lPort, sProxyUserName, sProxyPassword, _
+            Dim downloader As CDownload = New CDownload(URL, sUserName, sPassword, bUseProxy, sProxyServer, lPort, sProxyUserName, sProxyPassword, _
              fname, Me)
             ' The download runs on its own thread so the form stays responsive. CDownload receives
             ' Me so it can report progress and errors back.
-            Dim Thread1 As System.Threading.Thread = New System.Threading.Thread(AddressOf dléChargement.downloadFile)
-            Thread1.Start()
+            Dim downloadThread As System.Threading.Thread = New System.Threading.Thread(AddressOf downloader.downloadFile)
+            downloadThread.Start()
 
         Catch ex As Exception
             MessageBox.Show("Some Error occured while downloading file try again" + ex.ToString())
