@@ -80,10 +80,8 @@ Public Class CDownload
                     GlobalProxySelection.Select = pProxy
                 End If
 
-                ' Resolve the URI.
-                Dim uRIToResolve_Renamed As String = Me.UriToResolve
                 ' Open an stream to the HTTP resource specified by the HTTP URL.
-                Dim pRequest As HttpWebRequest = DirectCast(System.Net.WebRequest.Create(uRIToResolve_Renamed), System.Net.HttpWebRequest)
+                Dim pRequest As HttpWebRequest = DirectCast(System.Net.WebRequest.Create(UriToResolve), System.Net.HttpWebRequest)
 
                 pRequest.AllowAutoRedirect = True
                 If normalUserName <> Nothing Then pRequest.Credentials = New NetworkCredential(normalUserName, normalPassword)
@@ -185,10 +183,7 @@ Public Class CDownload
             Catch ex As System.Net.WebException
                 Console.WriteLine("A WebException has been caught!")
                 Console.WriteLine(ex.ToString())
-                Dim protError As Integer = Convert.ToInt32(ex.Status)
-
-                ' 7 represent protocol error.
-                If protError = 7 Then
+                If ex.Status = WebExceptionStatus.ProtocolError Then
                     Console.Write("The protocol error returned by the server is ")
                     Console.WriteLine(ex.Message)
                     Console.WriteLine()

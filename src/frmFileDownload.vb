@@ -31,7 +31,7 @@ Public Class frmFileDownload
 
         Select Case dres
             Case DialogResult.OK
-                Dim strFileNameFull As String = OpenFileDialog1.FileName.ToString()
+                Dim strFileNameFull As String = OpenFileDialog1.FileName
                 ' Keeps only the folder of the chosen file, e.g. "C:\dl\a.zip" becomes "C:\dl" on Windows and
                 ' "/dl/a.zip" becomes "/dl" under Mono.
                 Dim lastIndex As Integer = strFileNameFull.LastIndexOf(Path.DirectorySeparatorChar)
@@ -50,23 +50,23 @@ Public Class frmFileDownload
             ' download. It is re-enabled on a setup error, after an error report, or when
             ' HandleStatus sees 0 bytes remaining.
             cmdDownload.Enabled = False
-            Dim URL As String = txtURL.Text.ToString()
+            Dim URL As String = txtURL.Text
             If (URL = "") Then
                 Throw New ApplicationException("URL must be provided..")
             End If
-            Dim fname As String = txtFileName.Text.ToString()
-            Dim sUserName As String = txtUserName.Text.ToString()
+            Dim fname As String = txtFileName.Text
+            Dim sUserName As String = txtUserName.Text
 
-            Dim sPassword As String = txtPassword.Text.ToString()
-            Dim sProxyServer As String = txtProxyServer.Text.ToString()
+            Dim sPassword As String = txtPassword.Text
+            Dim sProxyServer As String = txtProxyServer.Text
             Dim bUseProxy As Boolean = checkBox1.Checked
             Dim sProxyUserName As String = Nothing
             Dim sProxyPassword As String = Nothing
             Dim lPort As Integer = 80
 
             If bUseProxy Then
-                sProxyUserName = txtProxyUserName.Text.ToString()
-                sProxyPassword = txtProxyPassword.Text.ToString()
+                sProxyUserName = txtProxyUserName.Text
+                sProxyPassword = txtProxyPassword.Text
                 If txtPort.Text = "" Then
                     txtPort.Text = "80"
                 End If
