@@ -16,7 +16,7 @@ Public Class CDownload
     Private ReadOnly proxyUserName As String
     Private ReadOnly proxyPassword As String
     Private ReadOnly proxyPort As Integer
-    Private ReadOnly Downloadedfile As String
+    Private ReadOnly downloadFolder As String
     Private ReadOnly frmMain As frmFileDownload = Nothing
     ''' <summary>
     ''' Kept as a field so the Finally block can close it on every path.
@@ -25,14 +25,14 @@ Public Class CDownload
     Private sFile As String = Nothing
 
     ''' <summary>
-    ''' fileNameOnDisk is a folder; the file name comes from the response URI.
+    ''' The file is saved in folderOnDisk under the name that the response URI gives.
     ''' </summary>
     Sub New(ByVal url As String, ByVal normalUser As String, ByVal normalPass As String, _
     ByVal proxy As Boolean, _
     ByVal proxyServer As String, ByVal proxyPort As Integer, _
     ByVal proxyUser As String, _
     ByVal proxyPass As String, _
-    ByVal fileNameOnDisk As String, _
+    ByVal folderOnDisk As String, _
     ByVal frmMain As frmFileDownload)
         Me.UriToResolve = url
         Me.normalUserName = normalUser
@@ -42,7 +42,7 @@ Public Class CDownload
         Me.proxyUserName = proxyUser
         Me.proxyPassword = proxyPass
         Me.proxyPort = proxyPort
-        Me.Downloadedfile = fileNameOnDisk
+        Me.downloadFolder = folderOnDisk
         Me.frmMain = frmMain
     End Sub
 
@@ -52,9 +52,9 @@ Public Class CDownload
     End Sub
 
 
-    Sub New(ByVal fileURL As String, ByVal fileNameOnDisk As String, _
+    Sub New(ByVal fileURL As String, ByVal folderOnDisk As String, _
     ByVal frmMain As frmFileDownload)
-        Me.New(fileURL, Nothing, Nothing, False, Nothing, 0, Nothing, Nothing, fileNameOnDisk, frmMain)
+        Me.New(fileURL, Nothing, Nothing, False, Nothing, 0, Nothing, Nothing, folderOnDisk, frmMain)
     End Sub
 
     ''' <summary>
@@ -113,16 +113,16 @@ Public Class CDownload
                 frmMain.HandleStatus(CInt(totalSize), False)
 
                 ' A target shorter than three characters leaves sFile as it was.
-                If Downloadedfile.Length >= 3 Then
-                    Dim writingPosition As Integer = Downloadedfile.LastIndexOf("\")
-                    If writingPosition = Downloadedfile.Length Then
-                        Filepath = Downloadedfile
-                        sFile = Downloadedfile & strFileName
+                If downloadFolder.Length >= 3 Then
+                    Dim lastBackslash As Integer = downloadFolder.LastIndexOf("\")
+                    If lastBackslash = downloadFolder.Length Then
+                        Filepath = downloadFolder
+                        sFile = downloadFolder & strFileName
                     Else
                         ' If condition perform only if "Filepath" is a Empty string. 
-                        If Filepath = "" Then Filepath = Downloadedfile
+                        If Filepath = "" Then Filepath = downloadFolder
                         ' Check if last character is "\" if not apend "\" else directly concat with file name.
-                        If Right(Filepath, 1) <> "\" Then Filepath = Downloadedfile & "\"
+                        If Right(Filepath, 1) <> "\" Then Filepath = downloadFolder & "\"
                         sFile = Filepath & strFileName
                     End If
                 End If

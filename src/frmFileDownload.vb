@@ -54,7 +54,7 @@ Public Class frmFileDownload
             If (URL = "") Then
                 Throw New ApplicationException("URL must be provided..")
             End If
-            Dim fname As String = txtFileName.Text
+            Dim folder As String = txtFileName.Text
             Dim sUserName As String = txtUserName.Text
 
             Dim sPassword As String = txtPassword.Text
@@ -74,7 +74,7 @@ Public Class frmFileDownload
                 lPort = CInt(txtPort.Text)
             End If
             Dim downloader As CDownload = New CDownload(URL, sUserName, sPassword, bUseProxy, sProxyServer, lPort, sProxyUserName, sProxyPassword, _
-             fname, Me)
+             folder, Me)
             ' The download runs on its own thread so the form stays responsive. CDownload receives
             ' Me so it can report progress and errors back.
             Dim downloadThread As System.Threading.Thread = New System.Threading.Thread(AddressOf downloader.downloadFile)
